@@ -49,7 +49,7 @@ Public Class WP_DL_IGreenView
         Return CogGraphicsRslt
     End Function
 
-    Public Overloads Sub New(ByVal tIGreenView As ViDi2.IGreenView)
+    Public Sub New(ByVal tIGreenView As ViDi2.IGreenView)
         MyBase.New(tIGreenView)
         mIGreenView = tIGreenView
         create = New DefaultGreenToolGraphicCreator

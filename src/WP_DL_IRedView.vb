@@ -52,7 +52,7 @@ Public Class WP_DL_IRedView
         Return CogGraphicsRslt
     End Function
 
-    Public Overloads Sub New(ByVal tIRedView As ViDi2.IRedView)
+    Public Sub New(ByVal tIRedView As ViDi2.IRedView)
         ' The base constructor runs first, so the shared view fields and mask are set before the
         ' red-specific values.
         MyBase.New(tIRedView)
