@@ -59,4 +59,14 @@ Public Class WP_DL_IView
             Return mMask
         End Get
     End Property
+    ReadOnly Property P_Pose As Matrix
+        Get
+            Return mPose
+        End Get
+    End Property
+    ReadOnly Property P_Size As Size
+        Get
+            Return mSize
+        End Get
+    End Property
 End Class
