@@ -97,8 +97,9 @@ Namespace ViDi2
         ''' </summary>
         Public Function Lock() As IImageLock
             Dim data As BitmapData = Bitmap.LockBits(New Rectangle(0, 0, Width, Height), ImageLockMode.ReadOnly, Bitmap.PixelFormat)
+            Dim taken As New IImageLock With {.PixelData = data.Scan0, .Step = data.Stride}
             Bitmap.UnlockBits(data)
-            Return New IImageLock With {.PixelData = data.Scan0, .Step = data.Stride}
+            Return taken
         End Function
     End Class
 
