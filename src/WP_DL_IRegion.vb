@@ -80,6 +80,7 @@ Public Class WP_DL_IRegion
             mCenter = New Point(.Center.X, .Center.Y)
             mCompactness = .Compactness
             mCoverage = .Coverage
+            mDeviation = .Deviation
             inners = New List(Of ReadOnlyCollection(Of Point))
             ' Each inner contour becomes its own read-only list, and the contour order and point
             ' order stay as given.

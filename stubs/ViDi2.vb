@@ -136,6 +136,7 @@ Namespace ViDi2
         Public Property Center As Point
         Public Property Compactness As Double
         Public Property Coverage As Double
+        Public Property Deviation As Double
         Public Property Inners As New List(Of ReadOnlyCollection(Of Point))
         Public Property Name As String
         Public Property Outer As New List(Of Point)

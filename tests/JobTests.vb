@@ -63,7 +63,7 @@ Public Class JobTests
             Assert.Equal(0.8, .P_Score)
             Assert.Equal({0.2, 0.6}, {.P_Threshold.P_Lower, .P_Threshold.P_Upper})
             Assert.Equal({"r1", "r2"}, .P_Regions.Select(Function(r) r.P_Name))
-            Assert.Equal(9.0, .P_Regions(1).P_Area)
+            Assert.Equal({9.0, 0.4}, {.P_Regions(1).P_Area, .P_Regions(1).P_Deviation})
             Assert.Equal(New Windows.Point(1, 1), .P_Regions(0).P_Center)
             Assert.Equal({New Windows.Point(5, 5), New Windows.Point(8, 5), New Windows.Point(5, 8)}, .P_Regions(1).P_Outer)
             Assert.Equal({New Windows.Point(1, 1), New Windows.Point(1, 2)}, .P_Regions(0).P_Inners.Single())

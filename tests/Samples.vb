@@ -44,7 +44,7 @@ Module Samples
                     .Regions = New List(Of IRegion) From {
                         New IRegion With {.Name = "r1", .Area = 2, .Center = Pt(1, 1), .Outer = New List(Of Point) From {Pt(0, 0), Pt(2, 0), Pt(0, 2)},
                             .Inners = New List(Of ObjectModel.ReadOnlyCollection(Of Point)) From {New List(Of Point) From {Pt(1, 1), Pt(1, 2)}.AsReadOnly()}},
-                        New IRegion With {.Name = "r2", .Area = 9, .Outer = New List(Of Point) From {Pt(5, 5), Pt(8, 5), Pt(5, 8)}}},
+                        New IRegion With {.Name = "r2", .Area = 9, .Deviation = 0.4, .Outer = New List(Of Point) From {Pt(5, 5), Pt(8, 5), Pt(5, 8)}}},
                     .ScoreMaps = New List(Of IMap) From {
                         New IMap With {.Name = "s1", .Scale = 2, .Data = Image(3, 2, PixelFormat.Format24bppRgb)},
                         New IMap With {.Name = "s2", .Scale = 4, .Data = Image(2, 2, PixelFormat.Format32bppArgb)}}}}})
