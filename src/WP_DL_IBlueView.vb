@@ -57,7 +57,7 @@ Public Class WP_DL_IMatch
     Private mAspectRatio As Double
     Private mFeatures As Collections.ObjectModel.ReadOnlyCollection(Of WP_DL_IFeature)
     Private mFeatureString As String
-    Private mModeName As String
+    Private mModelName As String
     Private mOrientation As Double
     Private mPoints As Collections.ObjectModel.ReadOnlyCollection(Of Windows.Point)
     Private mPose As Windows.Media.Matrix
@@ -80,7 +80,7 @@ Public Class WP_DL_IMatch
             mFeatures = New ObjectModel.ReadOnlyCollection(Of WP_DL_IFeature)(lsFeatures)
 
             mFeatureString = .FeatureString
-            mModeName = .ModelName
+            mModelName = .ModelName
             mOrientation = .Orientation
 
             Dim lsPoints As New List(Of Windows.Point)
@@ -123,7 +123,7 @@ Public Class WP_DL_IMatch
     End Property
     Public ReadOnly Property P_ModeName As String
         Get
-            Return mModeName
+            Return mModelName
         End Get
     End Property
     Public ReadOnly Property P_Orientation As Double

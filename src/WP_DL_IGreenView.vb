@@ -59,8 +59,8 @@ Public Class WP_DL_IGreenView
             mBestTag = New WP_DL_ITag(.BestTag)
             mExclusive = .Exclusive
             Dim wpTagArray As New List(Of WP_DL_ITag)
-            For Each tag2 As ViDi2.ITag In .Tags
-                wpTagArray.Add(New WP_DL_ITag(tag2))
+            For Each tag As ViDi2.ITag In .Tags
+                wpTagArray.Add(New WP_DL_ITag(tag))
             Next
             mTags = New ReadOnlyCollection(Of WP_DL_ITag)(wpTagArray)
             ' The threshold is kept as one Double here. The red view keeps an interval instead.

@@ -44,8 +44,8 @@ Public Class WP_DL_IRedView
     Function GetGraphicsFromAllRegions() As CogGraphicCollection
         Dim CogGraphicsRslt As New CogGraphicCollection
         Try
-            For Each cogGraphic1 As IRegion In mIRedView.Regions
-                CogGraphicsRslt.Add(create.CreateRegionGraphic(cogGraphic1, mIRedView))
+            For Each region As IRegion In mIRedView.Regions
+                CogGraphicsRslt.Add(create.CreateRegionGraphic(region, mIRedView))
             Next
         Catch
         End Try
@@ -67,16 +67,16 @@ Public Class WP_DL_IRedView
             Dim wpRegionArray As New List(Of WP_DL_IRegion)
             ' Regions are copied in source order, so an index into P_Regions matches the index
             ' used by GetGraphicsFromRegion.
-            For Each region2 As IRegion In .Regions
-                wpRegionArray.Add(New WP_DL_IRegion(region2))
+            For Each region As IRegion In .Regions
+                wpRegionArray.Add(New WP_DL_IRegion(region))
             Next
             mRegions = New ReadOnlyCollection(Of WP_DL_IRegion)(wpRegionArray)
             mScore = .Score
             Dim wpMapArray As New List(Of WP_DL_IMap)
             ' Score maps are copied in source order. An empty set gives an empty collection, not
             ' Nothing.
-            For Each map2 As IMap In .ScoreMaps
-                wpMapArray.Add(New WP_DL_IMap(map2))
+            For Each map As IMap In .ScoreMaps
+                wpMapArray.Add(New WP_DL_IMap(map))
             Next
             mScoreMaps = New ReadOnlyCollection(Of WP_DL_IMap)(wpMapArray)
             mThreshold = New WP_DL_Interval(.Threshold)

@@ -84,10 +84,10 @@ Public Class WP_DL_IRegion
             inners = New List(Of ReadOnlyCollection(Of Point))
             ' Each inner contour becomes its own read-only list, and the contour order and point
             ' order stay as given.
-            For Each item2 As ReadOnlyCollection(Of ViDi2.Point) In .Inners
+            For Each inner As ReadOnlyCollection(Of ViDi2.Point) In .Inners
                 Dim innerPointArray As List(Of Point) = New List(Of Point)
-                For Each point3 As ViDi2.Point In item2
-                    innerPointArray.Add(New Point(point3.X, point3.Y))
+                For Each vidiPoint As ViDi2.Point In inner
+                    innerPointArray.Add(New Point(vidiPoint.X, vidiPoint.Y))
                 Next
                 inners.Add(New ReadOnlyCollection(Of Point)(innerPointArray))
             Next
@@ -97,8 +97,8 @@ Public Class WP_DL_IRegion
 
             ' The outer contour keeps its point order, so drawing it in sequence traces the same
             ' outline.
-            For Each point4 As ViDi2.Point In .Outer
-                outerPointArray.Add(New Point(point4.X, point4.Y))
+            For Each vidiPoint As ViDi2.Point In .Outer
+                outerPointArray.Add(New Point(vidiPoint.X, vidiPoint.Y))
             Next
             mOuter = New ReadOnlyCollection(Of Point)(outerPointArray)
             mPerimeter = .Perimeter

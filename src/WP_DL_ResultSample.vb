@@ -58,8 +58,8 @@ Public Class WP_DL_ResultSample
             tIRedViews = New List(Of WP_DL_IRedView)
             ' Each view is cast to IRedView, so a marking of another tool type makes this call
             ' return False.
-            For Each view2 As ViDi2.IRedView In tImarking.Views
-                tIRedViews.Add(New WP_DL_IRedView(view2))
+            For Each view As ViDi2.IRedView In tImarking.Views
+                tIRedViews.Add(New WP_DL_IRedView(view))
             Next
 
             If CreatRecordAndGetGraphics Then
@@ -86,8 +86,8 @@ Public Class WP_DL_ResultSample
         Try
             tImarking = tSample.Markings.Item(toolName)
             tIBlueViews = New List(Of WP_DL_IBlueView)
-            For Each view2 As ViDi2.IBlueView In tImarking.Views
-                tIBlueViews.Add(New WP_DL_IBlueView(view2))
+            For Each view As ViDi2.IBlueView In tImarking.Views
+                tIBlueViews.Add(New WP_DL_IBlueView(view))
             Next
 
             If CreatRecordAndGetGraphics Then
@@ -107,8 +107,8 @@ Public Class WP_DL_ResultSample
         Try
             tImarking = tSample.Markings.Item(toolName)
             tIBlueReadViews = New List(Of WP_DL_IBlueView)
-            For Each view2 As ViDi2.IBlueView In tImarking.Views
-                tIBlueReadViews.Add(New WP_DL_IBlueView(view2))
+            For Each view As ViDi2.IBlueView In tImarking.Views
+                tIBlueReadViews.Add(New WP_DL_IBlueView(view))
             Next
 
             If CreatRecordAndGetGraphics Then
@@ -125,8 +125,8 @@ Public Class WP_DL_ResultSample
         Try
             tImarking = tSample.Markings.Item(toolName)
             tIGreenViews = New List(Of WP_DL_IGreenView)
-            For Each view2 As ViDi2.IGreenView In tImarking.Views
-                tIGreenViews.Add(New WP_DL_IGreenView(view2))
+            For Each view As ViDi2.IGreenView In tImarking.Views
+                tIGreenViews.Add(New WP_DL_IGreenView(view))
             Next
 
             If CreatRecordAndGetGraphics Then
@@ -150,8 +150,8 @@ Public Class WP_DL_ResultSample
             Select Case tType
                 Case ToolType.Localize
                     tIBlueViews = New List(Of WP_DL_IBlueView)
-                    For Each view2 As ViDi2.IBlueView In tImarking.Views
-                        tIBlueViews.Add(New WP_DL_IBlueView(view2))
+                    For Each view As ViDi2.IBlueView In tImarking.Views
+                        tIBlueViews.Add(New WP_DL_IBlueView(view))
                     Next
 
                     If CreatRecordAndGetGraphics Then
@@ -160,8 +160,8 @@ Public Class WP_DL_ResultSample
                     End If
                 Case ToolType.Read
                     tIBlueReadViews = New List(Of WP_DL_IBlueView)
-                    For Each view2 As ViDi2.IBlueView In tImarking.Views
-                        tIBlueReadViews.Add(New WP_DL_IBlueView(view2))
+                    For Each view As ViDi2.IBlueView In tImarking.Views
+                        tIBlueReadViews.Add(New WP_DL_IBlueView(view))
                     Next
 
                     If CreatRecordAndGetGraphics Then
@@ -170,8 +170,8 @@ Public Class WP_DL_ResultSample
                     End If
                 Case ToolType.Classify
                     tIGreenViews = New List(Of WP_DL_IGreenView)
-                    For Each view2 As ViDi2.IGreenView In tImarking.Views
-                        tIGreenViews.Add(New WP_DL_IGreenView(view2))
+                    For Each view As ViDi2.IGreenView In tImarking.Views
+                        tIGreenViews.Add(New WP_DL_IGreenView(view))
                     Next
 
                     If CreatRecordAndGetGraphics Then
@@ -180,8 +180,8 @@ Public Class WP_DL_ResultSample
                     End If
                 Case ToolType.Analyze
                     tIRedViews = New List(Of WP_DL_IRedView)
-                    For Each view2 As ViDi2.IRedView In tImarking.Views
-                        tIRedViews.Add(New WP_DL_IRedView(view2))
+                    For Each view As ViDi2.IRedView In tImarking.Views
+                        tIRedViews.Add(New WP_DL_IRedView(view))
                     Next
 
                     If CreatRecordAndGetGraphics Then
@@ -228,15 +228,15 @@ Public Class WP_DL_ResultSample
     Private Shared Function GetGraphicsFromRecord(InRecord As ICogRecord) As CogGraphicCollection
         Dim tCogGraphics As New CogGraphicCollection
 
-        For Each record1 As ICogRecord In InRecord.SubRecords
+        For Each record As ICogRecord In InRecord.SubRecords
             ' ICogGraphic content is tested first and added as a single item. Collection content
             ' is added item by item, in order.
-            If TypeOf record1.Content Is ICogGraphic Then
-                tCogGraphics.Add(CType(record1.Content, ICogGraphic))
-            ElseIf TypeOf record1.Content Is CogGraphicCollection Then
-                Dim myGraphics As CogGraphicCollection = CType(record1.Content, CogGraphicCollection)
-                For Each graphic1 As ICogGraphic In myGraphics
-                    tCogGraphics.Add(graphic1)
+            If TypeOf record.Content Is ICogGraphic Then
+                tCogGraphics.Add(CType(record.Content, ICogGraphic))
+            ElseIf TypeOf record.Content Is CogGraphicCollection Then
+                Dim myGraphics As CogGraphicCollection = CType(record.Content, CogGraphicCollection)
+                For Each graphic As ICogGraphic In myGraphics
+                    tCogGraphics.Add(graphic)
                 Next
             End If
         Next
@@ -246,13 +246,13 @@ Public Class WP_DL_ResultSample
     Private Shared Function GetGraphicsFromRecords(InRecord As ICogRecords) As CogGraphicCollection
         Dim tCogGraphics As New CogGraphicCollection
 
-        For Each record1 As ICogRecord In InRecord
-            If TypeOf record1.Content Is ICogGraphic Then
-                tCogGraphics.Add(CType(record1.Content, ICogGraphic))
-            ElseIf TypeOf record1.Content Is CogGraphicCollection Then
-                Dim myGraphics As CogGraphicCollection = CType(record1.Content, CogGraphicCollection)
-                For Each graphic1 As ICogGraphic In myGraphics
-                    tCogGraphics.Add(graphic1)
+        For Each record As ICogRecord In InRecord
+            If TypeOf record.Content Is ICogGraphic Then
+                tCogGraphics.Add(CType(record.Content, ICogGraphic))
+            ElseIf TypeOf record.Content Is CogGraphicCollection Then
+                Dim myGraphics As CogGraphicCollection = CType(record.Content, CogGraphicCollection)
+                For Each graphic As ICogGraphic In myGraphics
+                    tCogGraphics.Add(graphic)
                 Next
             End If
         Next
