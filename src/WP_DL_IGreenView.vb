@@ -23,14 +23,11 @@ Public Class WP_DL_IGreenView
     Function GetGraphicsFromAllTags() As CogGraphicCollection
         Dim CogGraphicsRslt As New CogGraphicCollection
         Try
-            Dim enumerator1 As Generic.IEnumerator(Of ViDi2.ITag)
             With mIGreenView
-                enumerator1 = .Tags.GetEnumerator
                 ' On any failure the loop stops, and only the graphics added so far are returned.
-                While enumerator1.MoveNext = True
-                    Dim vidiTag1 As ViDi2.ITag = enumerator1.Current
-                    CogGraphicsRslt.Add(create.CreateTagGraphic(vidiTag1, mIGreenView, New ViDi2.Point))
-                End While
+                For Each tag As ViDi2.ITag In .Tags
+                    CogGraphicsRslt.Add(create.CreateTagGraphic(tag, mIGreenView, New ViDi2.Point))
+                Next
             End With
         Catch
         End Try

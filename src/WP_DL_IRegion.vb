@@ -71,8 +71,6 @@ Public Class WP_DL_IRegion
     ''' contours gives an empty P_Inners, never Nothing.
     ''' </summary>
     Public Sub New(tIRegion As ViDi2.IRegion)
-        Dim inners As List(Of ReadOnlyCollection(Of Point))
-        Dim outerPointArray As List(Of Point)
         With tIRegion
 
             mArea = .Area
@@ -81,11 +79,11 @@ Public Class WP_DL_IRegion
             mCompactness = .Compactness
             mCoverage = .Coverage
             mDeviation = .Deviation
-            inners = New List(Of ReadOnlyCollection(Of Point))
+            Dim inners As New List(Of ReadOnlyCollection(Of Point))
             ' Each inner contour becomes its own read-only list, and the contour order and point
             ' order stay as given.
             For Each inner As ReadOnlyCollection(Of ViDi2.Point) In .Inners
-                Dim innerPointArray As List(Of Point) = New List(Of Point)
+                Dim innerPointArray As New List(Of Point)
                 For Each vidiPoint As ViDi2.Point In inner
                     innerPointArray.Add(New Point(vidiPoint.X, vidiPoint.Y))
                 Next
@@ -93,7 +91,7 @@ Public Class WP_DL_IRegion
             Next
             mInners = New ReadOnlyCollection(Of ReadOnlyCollection(Of Point))(inners)
             mName = .Name
-            outerPointArray = New List(Of Point)
+            Dim outerPointArray As New List(Of Point)
 
             ' The outer contour keeps its point order, so drawing it in sequence traces the same
             ' outline.

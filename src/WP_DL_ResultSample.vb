@@ -146,8 +146,7 @@ Public Class WP_DL_ResultSample
     Function CreatToolResult(toolName As String, Optional CreatRecordAndGetGraphics As Boolean = False) As Boolean
         Try
             tImarking = tSample.Markings.Item(toolName)
-            Dim tType As ViDi2.ToolType = tImarking.ToolType
-            Select Case tType
+            Select Case tImarking.ToolType
                 Case ToolType.Localize
                     tIBlueViews = New List(Of WP_DL_IBlueView)
                     For Each view As ViDi2.IBlueView In tImarking.Views
