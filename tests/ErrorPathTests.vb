@@ -1,5 +1,5 @@
 ''' <summary>
-''' The error paths listed at the end of shared/JOBS.md, one grouped test each.
+''' The error paths that the jobs rest on, one grouped test each.
 ''' </summary>
 Public Class ErrorPathTests
 

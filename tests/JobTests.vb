@@ -1,17 +1,17 @@
 Imports System.Drawing.Imaging
 
 ''' <summary>
-''' One test a job of shared/JOBS.md, each through WP_DL_ResultSample or a view class as a caller uses it.
+''' One test for each job of the library, each through WP_DL_ResultSample or a view class as a caller uses it.
 ''' </summary>
 Public Class JobTests
 
     <Fact>
-    Public Sub Job1_GetToolNames_ListsEachMarkingOnItsOwnLine()
+    Public Sub GetToolNames_ListsEachMarkingOnItsOwnLine()
         Assert.Equal("Localize" & vbNewLine & "Read" & vbNewLine & "Classify" & vbNewLine & "Analyze" & vbNewLine, MakeResult().GetToolNames())
     End Sub
 
     <Fact>
-    Public Sub Job2_LocalizeResult_CopiesEveryView()
+    Public Sub LocalizeResult_CopiesEveryView()
         Dim result As WP_DL_ResultSample = MakeResult()
         Assert.True(result.CreatBlueToolResult("Localize"))
         Dim views As List(Of WP_DL_IBlueView) = result.GetBlueViews()
@@ -34,7 +34,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job3_ReadResult_IsHeldBesideTheLocalizeResult()
+    Public Sub ReadResult_IsHeldBesideTheLocalizeResult()
         Dim result As WP_DL_ResultSample = MakeResult()
         Assert.True(result.CreatBlueToolResult())
         Assert.True(result.CreatBlueReadToolResult())
@@ -43,7 +43,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job4_ClassifyResult_CopiesTagsAndBestTag()
+    Public Sub ClassifyResult_CopiesTagsAndBestTag()
         Dim result As WP_DL_ResultSample = MakeResult()
         Assert.True(result.CreatGreenToolResult())
         With result.GetGreenViews().Single()
@@ -56,7 +56,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job5_AnalyzeResult_CopiesScoreRegionsAndMaps()
+    Public Sub AnalyzeResult_CopiesScoreRegionsAndMaps()
         Dim result As WP_DL_ResultSample = MakeResult()
         Assert.True(result.CreatRedToolResult())
         With result.GetRedViews().Single()
@@ -73,7 +73,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job6_CreatToolResult_FillsTheListOfTheMarkingsToolType()
+    Public Sub CreatToolResult_FillsTheListOfTheMarkingsToolType()
         Dim sample As ISample = MakeSample()
         Dim renamed As New ISample
         For Each pair As KeyValuePair(Of String, IMarking) In sample.Markings
@@ -92,7 +92,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job7_RecordAndGraphics_IncludeTheAnalyzeHeatMaps()
+    Public Sub RecordAndGraphics_IncludeTheAnalyzeHeatMaps()
         Dim result As WP_DL_ResultSample = MakeResult()
         Assert.True(result.CreatBlueToolResult("Localize", True))
         Assert.IsType(Of Records.BlueToolRecord)(result.GetRecord())
@@ -103,7 +103,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job8_ViewGraphics_AreMadeFromEachViewsResults()
+    Public Sub ViewGraphics_AreMadeFromEachViewsResults()
         Dim result As WP_DL_ResultSample = MakeResult()
         result.CreatBlueToolResult()
         result.CreatGreenToolResult()
@@ -125,7 +125,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job9_GraphicsOfAToolsLastRun_ComeFromTheNamedSubRecord()
+    Public Sub GraphicsOfAToolsLastRun_ComeFromTheNamedSubRecord()
         Dim tool As New PlainTool With {.InputImage = Image(2, 2, PixelFormat.Format24bppRgb)}
         tool.Graphics.Add(New LabelGraphic("first", Pt(1, 1)))
         tool.Graphics.Add(New LabelGraphic("second", Pt(2, 2)))
@@ -133,7 +133,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job10_ImageSnapshots_CopyTheBitmapsSizesAndLayout()
+    Public Sub ImageSnapshots_CopyTheBitmapsSizesAndLayout()
         Dim result As WP_DL_ResultSample = MakeResult()
         result.CreatBlueToolResult()
         result.CreatRedToolResult()
@@ -152,7 +152,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job11_ViewPoseAndSize_AreCopied()
+    Public Sub ViewPoseAndSize_AreCopied()
         Dim view As New WP_DL_IView(BlueView("a"))
         Assert.Equal(New Windows.Media.Matrix(1, 2, 3, 4, 5, 6), view.P_Pose)
         Assert.Equal(New Windows.Size(7, 8), view.P_Size)
